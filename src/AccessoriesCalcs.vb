@@ -105,7 +105,7 @@ Module AccessoriesCalcs
 
                 ElseIf IsUser("RENSANEX") Then
                     Why_Not = "not for RENSANEX"
-                    Select Case UCase(AccLin.rensanex)
+                    Select Case UCase(AccLin.roca)
                         Case "R"
                         Case Else
                             U = 0

@@ -73,7 +73,7 @@ L1:
 1125:
                 If Not CBool(ARI.Overall) Then Exit For
                 CalcWithOverallDim()
-                If Left$(ARI.ErMesg, 2) = "OK" Then ARI.ErMesg = String$(30, " ") : Exit For
+                If Left$(ARI.ErMesg, 2) = "OK" Then ARI.ErMesg = StrDup(30, " ") : Exit For
             Next K
             If K > 20 Then ARI.ErMesg = "coil calculation not possible: change data" : Exit Sub
             If ARI.CalcPower > ARI.ReqPowerKcalh Then Exit For

@@ -582,7 +582,7 @@ Module COILS_New_Coil_Main
         OutData.Info1 = ""
         ARI.PERM.User = "GARLAVIA"
 
-        Call Garlavia(InData, OutData)
+        Call Faco(InData, OutData)
 
 
         ' A message starting with "WARNING" in any letter case does not stop the calculation. Any

@@ -26,7 +26,7 @@ Partial Class CalcGrid
         '
         i = 0
         For j = 1 To Len(a)
-            i = i + oPDF_DOC.wdt(Asc(Mid(a, j, 1)))
+            i = i + oPDF_DOC.wdt(Strings.Asc(Mid(a, j, 1)))
         Next
         ' Glyph widths are in 1/1000 of the font size. Spacing is added between characters (Len -
         ' 1 gaps), then the result is scaled and divided by 72 to give inches. Example: widths

@@ -249,6 +249,27 @@ Partial Friend Class CalcGrid
 
 #Region "SORTS"
 
+    ''' <summary>
+    ''' Sorts the rows, Pos1(1..NumOfRows), on column nCol of Txts: as numbers when FieldType is
+    ''' 1, as text when it is 2; reversed when direction is des.
+    ''' </summary>
+    Private Sub DO_SORT()
+        Dim k As Integer
+
+        For k = 1 To NumOfRows
+            CodF(k) = Val(Txts(nCol, Pos1(k)))
+            CodS(k) = Txts(nCol, Pos1(k))
+        Next
+        If FieldType = 1 Then
+            DoSortF(NumOfRows, CodF, Pos1)
+        Else
+            DoSortS(NumOfRows, CodS, Pos1)
+        End If
+        If direction = des Then
+            Array.Reverse(Pos1, 1, NumOfRows)
+        End If
+    End Sub
+
 
     ''' <summary>
     ''' This is an ascending bubble sort over items 1..NumOf, where index 0 is not used. Pos1 is

@@ -149,8 +149,6 @@ Partial Friend Class CalcGrid
     Dim i As Short
 
 
-    Dim objWorkbook As Object
-    Dim objSheet As Object
     Dim stringToPrint As String
 
 

@@ -333,19 +333,19 @@ End Sub
 
     Private Sub Cmd_WORD_EXPORT_VISIB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cmd_WORD_EXPORT_VISIB.Click
         DisableCmd()
-        SPLASH2.Show()
+        PROGRESS_OF_CALC.Show()
         System.Windows.Forms.Application.DoEvents()
         FaiTestoStampa(1)
-        SPLASH2.Close()
+        PROGRESS_OF_CALC.Close()
         EnableCmd()
     End Sub
 
     Private Sub Cmd_WORD_EXPORT_INVISIB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cmd_WORD_EXPORT_INVISIB.Click
         DisableCmd()
-        SPLASH2.Show()
+        PROGRESS_OF_CALC.Show()
         System.Windows.Forms.Application.DoEvents()
         FaiTestoStampa(2)
-        SPLASH2.Close()
+        PROGRESS_OF_CALC.Close()
         EnableCmd()
     End Sub
 
@@ -522,7 +522,7 @@ End Sub
 
             .Filter = filter
             .RestoreDirectory = True
-            .FileName = CalcFileName
+            .FileName = ProjArchiv
 
             On Error Resume Next
             If .ShowDialog() <> Windows.Forms.DialogResult.OK Then

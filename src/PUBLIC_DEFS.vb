@@ -287,7 +287,7 @@ Public Is_SERIES_UNDER_DEVELOPEMENT As Boolean
         End Sub
     End Structure
     ''' <summary>
-    ''' Risc and Raff use 1 and 2 here, the same values as in Funct.
+    ''' Risc and Raff use 1 and 2 here, the same values as in eFun.
     ''' </summary>
     Public Enum QualiFun
         Risc = 1
@@ -304,12 +304,12 @@ Public Is_SERIES_UNDER_DEVELOPEMENT As Boolean
         Public SKCode As String
         Public SKCode0 As String
         Public SKCode0JALRAREL As String
-        Public SKCode0SYVIVIA As String
+        Public SKCode0VTERRA As String
         Public SKCode0FAIR As String
         Public SK_ECMCode As String
         Public SK_ECMCode0 As String
         Public SK_ECMCode0JALRAREL As String
-        Public SK_ECMCode0SYVIVIA As String
+        Public SK_ECMCode0VTERRA As String
         Public SK_ECMCode0FAIR As String
         Public VideoNam As String
         Public Nam As String
@@ -393,9 +393,9 @@ Public Is_SERIES_UNDER_DEVELOPEMENT As Boolean
     Public EachSizeAllModelsName(12) As String
 
 
-    Enum Funct
-        Risc = 1
-        Raff = 2
+    Enum eFun
+        CAL = 1
+        FRE = 2
     End Enum
 
     Public ThisSizeMainCoilClasses(6) As Short

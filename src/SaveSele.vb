@@ -60,7 +60,7 @@ Module SaveSele
         speed = values(yPrimFun).Speed
 
         ySecFun = 0
-        If (inp(ActualPos).QualiFun = QualiFun_Both01) Or (inp(ActualPos).QualiFun = QualiFun_Both10) Then
+        If (inp(ActualPos).QualiFun = QualiFun.RaffRisc) Or (inp(ActualPos).QualiFun = QualiFun.RiscRaff) Then
             ySecFun = CShort(GiveYSecFun())
             ' No secondary row for this speed. Warn, cancel and save nothing.
             If ySecFun = 0 Then
@@ -89,7 +89,7 @@ Module SaveSele
             yPrimFun = GiveYPrimFun()
 
             ' get ysecfunc
-            If (inp(ActualPos).QualiFun = QualiFun_Both01) Or (inp(ActualPos).QualiFun = QualiFun_Both10) Then
+            If (inp(ActualPos).QualiFun = QualiFun.RaffRisc) Or (inp(ActualPos).QualiFun = QualiFun.RiscRaff) Then
                 ySecFun = CShort(GiveYSecFun())
             End If
 
@@ -236,7 +236,7 @@ Module SaveSele
 
 
         ' if QualiFun = 1  with yPrimFun
-        If (inp(ActualPos).QualiFun = QualiFun_Rf) Then
+        If (inp(ActualPos).QualiFun = QualiFun.Risc) Then
 
             ' Only the heating side is filled, and the cooling fields keep the zeros from
             ' ClearValues.
@@ -245,7 +245,7 @@ Module SaveSele
         End If
 
         ' if QualiFun = 2 Then   With yPrimFun
-        If (inp(ActualPos).QualiFun = QualiFun_Rr) Then
+        If (inp(ActualPos).QualiFun = QualiFun.Raff) Then
             ' Only the cooling side is filled, and the heating fields keep the zeros from
             ' ClearValues.
             yRaff = yPrimFun
@@ -255,7 +255,7 @@ Module SaveSele
 
         ' if QualiFun = 3 Then With yPrimFun                 YRaff
         ' With ySecFun                YRisc
-        If (inp(ActualPos).QualiFun = QualiFun_Both01) Then
+        If (inp(ActualPos).QualiFun = QualiFun.RaffRisc) Then
             yRaff = yPrimFun
             SaveRaff()
             ' As in the case below, the second save overwrites the shared fields with the ySecFun
@@ -267,7 +267,7 @@ Module SaveSele
 
         ' if QualiFun = 4 Then With yPrimFun                 Yrisc
         ' With ySecFun                Yraff
-        If (inp(ActualPos).QualiFun = QualiFun_Both10) Then
+        If (inp(ActualPos).QualiFun = QualiFun.RiscRaff) Then
             ' wieder oben aufgemacht denn: der erste ist der dominierende
             yRisc = yPrimFun
             ' Both SaveRisc and SaveRaff write the shared fields (MotorW, SPEED_NAME, VOLT,

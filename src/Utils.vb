@@ -588,19 +588,19 @@ Module Utils
 
 
     ''' <summary>
-    ''' GARREREL and any brand not listed both use PREZZO_SAB.
+    ''' GARREREL and any brand not listed both use PREZZO_ELLELIA.
     ''' </summary>
     Public Function UserIdx() As PriceIndex
         If IsUser("JALRAREL") Then
             UserIdx = PriceIndex.PREZZO_Jalrarel
         ElseIf IsUser("RENSANEX") Then
-            UserIdx = PriceIndex.PREZZO_rensanex
+            UserIdx = PriceIndex.PREZZO_roca
         ElseIf IsUser("FAIR") Then
             UserIdx = PriceIndex.PREZZO_FAIR
         ElseIf IsUser("GARREREL") Then
-            UserIdx = PriceIndex.PREZZO_SAB
+            UserIdx = PriceIndex.PREZZO_ELLELIA
         Else
-            UserIdx = PriceIndex.PREZZO_SAB
+            UserIdx = PriceIndex.PREZZO_ELLELIA
         End If
     End Function
 

@@ -133,7 +133,7 @@ EndSt:
         AccLin.prezzo2 = StringFromField(25)
         AccLin.prezzo3 = StringFromField(26)
         AccLin.PriceJalrarel = StringFromField(27)
-        AccLin.PriceCMLSpanish = StringFromField(28)
+        AccLin.PriceNORRALINSpanish = StringFromField(28)
 
 
         AccLin.SIZE1 = StringFromField(13)

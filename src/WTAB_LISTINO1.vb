@@ -123,13 +123,13 @@ Module WTAB_LISTINO1
         Exec(1).SK_ECMCode0 = ""
         Exec(2).SK_ECMCode0 = "MB"
         '----------------------------------
-        Exec(1).SKCode0YORK = "Y"
-        Exec(2).SKCode0YORK = "Y"
-        Exec(3).SKCode0YORK = "Y-MP"
-        Exec(4).SKCode0YORK = "Y-MP"
+        Exec(1).SKCode0JALRAREL = "Y"
+        Exec(2).SKCode0JALRAREL = "Y"
+        Exec(3).SKCode0JALRAREL = "Y-MP"
+        Exec(4).SKCode0JALRAREL = "Y-MP"
 
-        Exec(1).SK_ECMCode0YORK = "Y"
-        Exec(2).SK_ECMCode0YORK = "Y-MP"
+        Exec(1).SK_ECMCode0JALRAREL = "Y"
+        Exec(2).SK_ECMCode0JALRAREL = "Y-MP"
 
         Exec(1).SKCode0VTERRA = "" 'H, V
         Exec(2).SKCode0VTERRA = "" 'HE,VE

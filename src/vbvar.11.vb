@@ -401,7 +401,7 @@ Partial Module vbvar
         Dim i As Short, wdt As Single
         wdt = 0
         For i = 1 To Len(a)
-            wdt += oPDF_DOC.get_wdt(Asc(Mid$(a, i, 1)))
+            wdt += oPDF_DOC.wdt(Asc(Mid$(a, i, 1)))
         Next
         ' Glyph widths are in thousandths of the font size: 500 units at 10 points is 5 points.
         ' Character spacing is added Len - 1 times, and the total is scaled by the Tz percentage.

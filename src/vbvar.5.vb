@@ -1,9 +1,5 @@
 Partial Module vbvar
 
-    Dim RaffLAT_1speed As Single
-    Dim RaffPower_1speed As Single
-    Dim RaffPSE_1speed As Single
-    Dim Raffqw_1speed As Single
 
     ''' <summary>
     ''' Prints the table for the three standard speeds from indexes 1 to 3 of the H_ arrays.

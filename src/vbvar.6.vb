@@ -8,7 +8,6 @@ Imports System.Drawing.Printing
 Partial Module vbvar
     ' RICH_PRN.VBP
 
-    Private MotorW_1speed As Single
 
     ''' <summary>
     ''' The last n space-separated words of f are value columns and everything before them is the

@@ -87,6 +87,12 @@ Partial Module vbvar
         ModelP = ModelP & b
     End Sub
 
+    Private Sub ModelDescrTRANE2()
+        ' Model suffix: 2 or 4 pipes, then "-IR" for executions 3 and 4.
+        If NumOfCoils = 1 Then b = "-2P" Else b = "-4P"
+        If Esec = 3 Or Esec = 4 Then b = b + "-IR"
+    End Sub
+
     Private Sub ModelDescrXLS()
         f = TABELLE.FramLin()
         If Left(f, 1) = "!" Then
