@@ -50,9 +50,12 @@ Friend Module MainProg
         CalcGrid_LandScape = True
 
         SetFormIcon(My.Forms.FCS_GARREREL)
-        My.Forms.FCS_GARREREL.Show()
-
         Parm.Fase = FaseSTART
+        ' The screens start once the main window is shown, after its Load.
+        My.Forms.FCS_GARREREL.BeginInvoke(New MethodInvoker(AddressOf Screens))
+    End Sub
+
+    Private Sub Screens()
         Do
             NextScreen()
         Loop
