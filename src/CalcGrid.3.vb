@@ -214,7 +214,8 @@ Partial Friend Class CalcGrid
         Next
 
         For l As Short = 0 To grd.ColumnCount - 1
-            grd.Columns(l).Width = Col_Wid(l)
+            ' A width below the column's minimum takes the minimum, as .NET does; Mono throws.
+            grd.Columns(l).Width = Math.Max(Col_Wid(l), grd.Columns(l).MinimumWidth)
             ' Any column with a scaled width below 1 is hidden, so a weight of 0 is how an edition
             ' drops a column.
             If Col_Wid(l) < 1 Then grd.Columns(l).Visible = False

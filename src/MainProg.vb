@@ -77,6 +77,7 @@ Friend Module MainProg
 
             Case FaseAskMobil
                 My.Forms.AskMobil.ShowDialog()
+                InpActualPosSpeed = inp(ActualPos).speed
                 If Parm.PressedKey = 10 Then Parm.Fase = FaseAskOffData Else Parm.Fase = FaseAskOperData2
 
             Case FaseAskOperData2
