@@ -22,6 +22,19 @@ Friend Module MainProg
     Const FaseOfferShow As Short = 9
 
     Public Sub Main()
+        LoadProgramData()
+        If Not Database_is_found Then ExitProg()
+
+        SetFormIcon(My.Forms.FCS_GARREREL)
+        Parm.Fase = FaseSTART
+        ' The screens start once the main window is shown, after its Load.
+        My.Forms.FCS_GARREREL.BeginInvoke(New MethodInvoker(AddressOf Screens))
+    End Sub
+
+    ''' <summary>
+    ''' Language, saved choices, parameters and every table of SAB.dat, as the program starts.
+    ''' </summary>
+    Friend Sub LoadProgramData()
         Dim i As Short
 
         ExcelUnavailableMsg = Unavailable_NOT_TESTED
@@ -43,16 +56,10 @@ Friend Module MainProg
         End If
 
         InitializeProgramData()
-        If Not Database_is_found Then ExitProg()
 
         FirstTime2T = True
         FirstTime4T = True
         CalcGrid_LandScape = True
-
-        SetFormIcon(My.Forms.FCS_GARREREL)
-        Parm.Fase = FaseSTART
-        ' The screens start once the main window is shown, after its Load.
-        My.Forms.FCS_GARREREL.BeginInvoke(New MethodInvoker(AddressOf Screens))
     End Sub
 
     Private Sub Screens()
@@ -85,12 +92,7 @@ Friend Module MainProg
                 If Parm.PressedKey = 10 Then
                     Parm.Fase = FaseAskMobil
                 Else
-                    'calcolo
-                    inp(ActualPos).Scelto = -1
-                    er = ""
-                    ExeCalc()
-                    Unload_PROGRESS_OF_CALC()
-                    If Parm.PressedKey <> 10 And NumOfRows > 0 And er <> "Interrupted by user" Then Parm.Fase = FaseCalcGrid
+                    If Calculate() Then Parm.Fase = FaseCalcGrid
                 End If
 
             Case FaseCalcGrid
@@ -124,6 +126,18 @@ Friend Module MainProg
                 If Parm.PressedKey = 10 Then Parm.Fase = FaseAskMoreGrid Else Parm.Fase = FaseSTART
         End Select
     End Sub
+
+    ''' <summary>
+    ''' The calculation of the actual position, once its operating data are given: False sends
+    ''' the user back to them (an error, no unit found, or a stop in the progress window).
+    ''' </summary>
+    Friend Function Calculate() As Boolean
+        inp(ActualPos).Scelto = -1
+        er = ""
+        ExeCalc()
+        Unload_PROGRESS_OF_CALC()
+        Return Parm.PressedKey <> 10 And NumOfRows > 0 And er <> "Interrupted by user"
+    End Function
 
     ''' <summary>
     ''' What the buttons of a screen call: 1 OK, 2 back, 3 to the beginning, 4 exit.
