@@ -86,7 +86,6 @@ Partial Class AskMoreGrid
         '
         Me.Cmd11.BackColor = System.Drawing.SystemColors.Control
         Me.Cmd11.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Cmd11.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Cmd11.ForeColor = System.Drawing.SystemColors.ControlText
         Me.Cmd11.Image = My.Resources.Resources.lc06300
         Me.Cmd11.Location = New System.Drawing.Point(745, 20)
@@ -103,7 +102,6 @@ Partial Class AskMoreGrid
         '
         Me.Cmd12.BackColor = System.Drawing.SystemColors.Control
         Me.Cmd12.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Cmd12.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Cmd12.ForeColor = System.Drawing.SystemColors.ControlText
         Me.Cmd12.Image = My.Resources.Resources.back_large
         Me.Cmd12.Location = New System.Drawing.Point(673, 20)

@@ -72,7 +72,6 @@ Partial Class UserData
         '
         Me.Cmd11.BackColor = System.Drawing.SystemColors.Control
         Me.Cmd11.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Cmd11.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Cmd11.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Cmd11.ForeColor = System.Drawing.SystemColors.ControlText
         Me.Cmd11.Image = My.Resources.Resources.lc06300

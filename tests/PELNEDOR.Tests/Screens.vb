@@ -2,6 +2,8 @@ Imports System.Collections.Concurrent
 Imports System.Reflection
 Imports System.Threading
 
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The tests' way into the program: its start-up once, and one thread that owns every form, where
 ''' a timer answers message boxes and acts on screens while they are shown modally.
@@ -11,6 +13,7 @@ Friend Module Screens
     Private ReadOnly Work As New BlockingCollection(Of Action)
     Private UiThread As Thread
     Private Loaded As Boolean
+    Private StepFailure As Exception
 
     ''' <summary>The texts of the message boxes answered so far.</summary>
     Public ReadOnly Messages As New List(Of String)
@@ -32,6 +35,8 @@ Friend Module Screens
                      Try
                          If Not Loaded Then
                              ChDir(AppDomain.CurrentDomain.BaseDirectory)
+                             PROG_USER = "GARREREL"             'as the main window's Load sets them
+                             ShownProgramVersion = "V197"
                              LoadProgramData()
                              Loaded = True
                          End If
@@ -43,6 +48,8 @@ Friend Module Screens
                      End Try
                  End Sub)
         done.Wait()
+        If failure Is Nothing Then failure = StepFailure
+        StepFailure = Nothing
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
@@ -79,7 +86,14 @@ Friend Module Screens
             Dim s = Steps.FirstOrDefault(Function(p) p.Key Is f.GetType())
             If s.Key IsNot Nothing Then
                 Steps.Remove(s)
-                s.Value.Invoke(f)
+                ' Posted, so that a dialog the action opens is watched in turn.
+                f.BeginInvoke(New Action(Sub()
+                                             Try
+                                                 s.Value.Invoke(f)
+                                             Catch ex As Exception
+                                                 StepFailure = ex
+                                             End Try
+                                         End Sub))
                 Exit For
             End If
         Next

@@ -2,6 +2,8 @@ Imports Xunit
 
 Public Class StartTests
 
+    Private Shared ReadOnly Forms As Global.PELNEDOR.My.MyProject.MyForms = Global.PELNEDOR.My.MyProject.Forms
+
     <Fact>
     Public Sub StartShowsTheFiveOptionsFromTheDataFile()
         Dim texts As New List(Of String)
@@ -11,9 +13,51 @@ Public Class StartTests
                                      Next
                                      f.Cmd11.PerformClick()
                                  End Sub)
-        Screens.Run(Sub() Global.PELNEDOR.My.MyProject.Forms.START.ShowDialog())
+        Screens.Run(Sub() Forms.START.ShowDialog())
         Assert.Equal({"New project", "Open a saved project", "Revise the current project", "Configuration", "Language"}, texts)
         Assert.Equal(4, Parm.PressedKey)
+    End Sub
+
+    <Fact>
+    Public Sub ConfigurationIsSavedAndAnEmptyNameRefused()
+        Screens.OnShown(Of UserData)(Sub(f)
+                                        f.TextBox0.Text = ""
+                                        f.Cmd11.PerformClick()          'refused: the dialog stays
+                                        f.TextBox0.Text = "Anna"
+                                        f.TextBox12.Text = "/tmp/progetti"
+                                        f.TextBox14.Text = "wrong"
+                                        f.Cmd11.PerformClick()
+                                    End Sub)
+        Screens.Run(Sub() Forms.UserData.ShowDialog())
+        Assert.StartsWith("Dare un valore per: ", Screens.Messages.Last())
+        Global.PELNEDOR.My.MySettings.Default.Reload()
+        Assert.Equal("Anna", Global.PELNEDOR.My.MySettings.Default.Nome)
+        Assert.Equal("/tmp/progetti", Global.PELNEDOR.My.MySettings.Default.PercorsoArchiviazioneProgetti)
+        Assert.False(User_Internal)
+    End Sub
+
+    <Fact>
+    Public Sub LanguageChangeReloadsTheTextsAndIsKept()
+        Dim italian As String = Nothing
+        Screens.OnShown(Of START)(Sub(f)
+                                     Screens.OnShown(Of What_Lang)(Sub(w)
+                                                                      w.Lst.SelectedIndex = 0  'Italian
+                                                                      w.Cmd11.PerformClick()
+                                                                  End Sub)
+                                     f.Option04.Checked = True
+                                     f.Cmd11.PerformClick()
+                                     italian = f.Option00.Text
+                                     Screens.OnShown(Of What_Lang)(Sub(w)
+                                                                      w.Lst.SelectedIndex = 1  'English again
+                                                                      w.Cmd11.PerformClick()
+                                                                  End Sub)
+                                     f.Option04.Checked = True
+                                     f.Cmd11.PerformClick()
+                                     f.Cmd11.PerformClick()
+                                 End Sub)
+        Screens.Run(Sub() Forms.START.ShowDialog())
+        Assert.Equal("Nuovo progetto", italian)
+        Assert.Equal(1, Global.PELNEDOR.My.MySettings.Default.TextField)
     End Sub
 
 End Class
