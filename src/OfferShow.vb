@@ -399,7 +399,8 @@ End Sub
         ip = 0
         SaveChar = 0
         Do
-            ip = InStr((ip + 1), ProjArchiv, "\")
+            ' The folder ends at the last separator: "\" on Windows, "/" under Mono.
+            ip = InStr((ip + 1), ProjArchiv, Path.DirectorySeparatorChar)
             If ip < 1 Then Exit Do
 
             SaveChar = ip

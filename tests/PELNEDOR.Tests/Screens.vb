@@ -16,6 +16,7 @@ Friend Module Screens
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly Answers As New Queue(Of DialogResult)
     Private ReadOnly Steps As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private ReadOnly FileNames As New Queue(Of String)
 
     ''' <summary>
     ''' Runs action on the forms' thread, with the program's data loaded as Main loads them.
@@ -32,6 +33,9 @@ Friend Module Screens
                      Try
                          If Not Loaded Then
                              ChDir(AppDomain.CurrentDomain.BaseDirectory)
+                             ' What the main window's Load sets before Main: the edition.
+                             ShownProgramVersion = "V197"
+                             PROG_USER = "GARREREL"
                              LoadProgramData()
                              Loaded = True
                          End If
@@ -58,6 +62,13 @@ Friend Module Screens
         Steps.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) action(CType(f, T))))
     End Sub
 
+    ''' <summary>The next file dialogs are answered with these file names, in order; then cancelled.</summary>
+    Public Sub AnswerFile(ParamArray names() As String)
+        For Each n In names
+            FileNames.Enqueue(n)
+        Next
+    End Sub
+
     Private Sub Pump()
         Dim tick As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler tick.Tick, AddressOf Watch
@@ -76,10 +87,25 @@ Friend Module Screens
                 f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
                 Exit For
             End If
+            Dim owner = f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
+            If owner IsNot Nothing AndAlso TypeOf owner.GetValue(f) Is FileDialog Then
+                ' Mono's file dialog: its file name box and its Open/Save or Cancel button.
+                Dim part = Function(n As String) GetType(FileDialog).GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(owner.GetValue(f))
+                Dim button = part("cancelButton")
+                If FileNames.Count > 0 Then
+                    CType(part("fileNameComboBox"), ComboBox).Text = FileNames.Dequeue()
+                    button = part("openSaveButton")
+                End If
+                f.BeginInvoke(New Action(AddressOf CType(button, Button).PerformClick))
+                Exit For
+            End If
             Dim s = Steps.FirstOrDefault(Function(p) p.Key Is f.GetType())
-            If s.Key IsNot Nothing Then
+            ' Not while a form's Load lets events through (DoEvents): the form is not ready yet.
+            If s.Key IsNot Nothing AndAlso Not New StackTrace().GetFrames().Any(Function(fr) fr.GetMethod().Name = "OnLoad") Then
                 Steps.Remove(s)
-                s.Value.Invoke(f)
+                ' Run after this tick, so that the timer (not re-entered under Mono) serves the
+                ' dialogs the action opens.
+                f.BeginInvoke(New Action(Sub() s.Value.Invoke(f)))
                 Exit For
             End If
         Next

@@ -1,0 +1,105 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>
+''' A project as a user makes it: START's new project, the offer's prices ticked, OK (Enter) on each
+''' screen with its defaults, the calculation, then OK on the results, the accessories and the positions.
+''' </summary>
+Friend Module Project
+
+    ' OpenArchDat cuts a file name at its first dot, so the archive folder has none.
+    Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "pelnedor_archive")
+
+    Public Sub Make()
+        Directory.CreateDirectory(Folder)
+        For Each f In Directory.GetFiles(Folder)
+            File.Delete(f)
+        Next
+        Global.PELNEDOR.My.Settings.PercorsoArchiviazioneProgetti = Folder
+        Screens.OnShown(Of START)(Sub(f) f.Cmd11.PerformClick())
+        Screens.OnShown(Of AskOffData)(Sub(f)
+                                          ' The print flags, top down: heading, descriptions, technical
+                                          ' data, gross prices, net prices, conditions, drawing.
+                                          Dim flags = f.Frame2.Controls.OfType(Of CheckBox).Where(Function(c) c.Visible).OrderBy(Function(c) c.Top).ToList()
+                                          flags(3).Checked = True
+                                          flags(4).Checked = True
+                                          f.Cmd11.PerformClick()
+                                      End Sub)
+        Screens.OnShown(Of AskMobil)(Sub(f) f.Cmd11.PerformClick())
+        Screens.OnShown(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick())
+        Screens.OnShown(Of CalcGrid)(Sub(f) f.Cmd11.PerformClick())
+        ' Their OK buttons carry a DialogResult, which under Mono closes the form before the click.
+        Screens.OnShown(Of AccGrid)(Sub(f)
+                                       f.Cmd11.DialogResult = DialogResult.None
+                                       f.Cmd11.PerformClick()
+                                   End Sub)
+        Screens.OnShown(Of AskMoreGrid)(Sub(f)
+                                           f.Cmd11.DialogResult = DialogResult.None
+                                           f.Cmd11.PerformClick()
+                                       End Sub)
+        Screens.Run(Sub()
+                        With Global.PELNEDOR.My.MyProject.Forms
+                            .START.ShowDialog()
+                            At_prog_start = False
+                            .AskOffData.ShowDialog()
+                            .AskMobil.ShowDialog()
+                            InpActualPosSpeed = inp(ActualPos).speed
+                            .AskOperData2.ShowDialog()
+                            Assert.True(Calculate())
+                            .CalcGrid.ShowDialog()
+                            .AccGrid.ShowDialog()
+                            .AskMoreGrid.ShowDialog()
+                        End With
+                    End Sub)
+    End Sub
+
+    ''' <summary>Shows the offer, does action on it, then goes back.</summary>
+    Public Sub OnOffer(ByVal action As Action(Of OfferShow))
+        Screens.OnShown(Of OfferShow)(Sub(f)
+                                          action(f)
+                                          f.CmdBACK.PerformClick()
+                                      End Sub)
+        Screens.Run(Sub() Global.PELNEDOR.My.MyProject.Forms.OfferShow.ShowDialog())
+    End Sub
+
+    ''' <summary>The chosen unit's results at each speed, as saved.</summary>
+    Public Function Results() As String
+        Dim s As String = ""
+        For k = 1 To 20
+            s &= SpeedVals(1, k).ActualModelName & " " & SpeedVals(1, k).RaffPower & " " & SpeedVals(1, k).Raffqw & ";"
+        Next
+        Return s
+    End Function
+
+End Module
+
+Public Class ProjectFileTests
+
+    <Fact>
+    Public Sub SavedProjectReopensWithTheSamePositionsResultsAndOffer()
+        Project.Make()
+        Dim offer As String = "", results As String = Project.Results(), size As Short = inp(1).mdIdx
+        Screens.AnswerFile(Path.Combine(Project.Folder, "job.vco"))
+        Project.OnOffer(Sub(f)
+                            offer = f.T.Text
+                            f.CmdSave.PerformClick()
+                        End Sub)
+        Assert.Contains("CRR", File.ReadAllText(Path.Combine(Project.Folder, "job.rtf")))
+
+        inp(1) = New InpDatEachUnit()
+        SpeedVals(1, 1) = New SavDatEachSpeed()
+        Screens.AnswerFile(Path.Combine(Project.Folder, "job.vco"))
+        Screens.OnShown(Of START)(Sub(f)
+                                     f.Option01.Checked = True
+                                     f.Cmd11.PerformClick()
+                                 End Sub)
+        Screens.Run(Sub() Global.PELNEDOR.My.MyProject.Forms.START.ShowDialog())
+        Assert.Equal(size, inp(1).mdIdx)
+        Assert.Equal(results, Project.Results())
+        Dim reopened As String = ""
+        Project.OnOffer(Sub(f) reopened = f.T.Text)
+        Assert.Contains("CRR", offer)
+        Assert.Equal(offer, reopened)
+    End Sub
+
+End Class
