@@ -102,4 +102,27 @@ Public Class ProjectFileTests
         Assert.Equal(offer, reopened)
     End Sub
 
+    <Fact>
+    Public Sub FileThatIsNotAProjectIsRefused()
+        Dim other As String = Path.Combine(Project.Folder, "other.vco")
+        Directory.CreateDirectory(Project.Folder)
+        File.WriteAllText(other, New String("x"c, 9000))
+        InOff.NumOff = "before"
+        Dim offer As String = "", stayed As Boolean
+        Screens.Messages.Clear()
+        Screens.AnswerFile(other)
+        Screens.OnShown(Of START)(Sub(f)
+                                     f.Option01.Checked = True
+                                     f.Cmd11.PerformClick()
+                                     stayed = f.Visible
+                                     offer = InOff.NumOff
+                                     f.Option00.Checked = True
+                                     f.Cmd11.PerformClick()
+                                 End Sub)
+        Screens.Run(Sub() Global.PELNEDOR.My.MyProject.Forms.START.ShowDialog())
+        Assert.Equal({"The file is not a valid project or is damaged: " & other}, Screens.Messages)
+        Assert.True(stayed)
+        Assert.Equal("before", offer)
+    End Sub
+
 End Class
