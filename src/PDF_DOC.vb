@@ -887,7 +887,8 @@ ERR_OUT:        MsgBox("ERR: ObjStarts", 0, "")
         ' null-terminated program path.
         Res = FindExecutable(cFileNam & vbNullChar, cDirNam & vbNullChar, app)
         pos = InStr(app, Chr(0), CompareMethod.Binary)
-        app = Left(app, pos - 1)
+        ' Under Mono FindExecutableA is mapped to sched_yield (App.config), which writes no result.
+        If pos > 0 Then app = Left(app, pos - 1)
         If Res <= 32 Then
             If Res = 0 Then
                 MsgBox("The system is out of memory or resources.")
@@ -1490,6 +1491,8 @@ ERR_OUT:        MsgBox("ERR: ObjStarts", 0, "")
     Public Sub New()
         ' The width table must be filled before START_NEW_DOC prints it.
         PDF_WIDTHS()
+        ' ObjStarts grows ObjStart from its upper bound, which an array never allocated has not.
+        ReDim ObjStart(0)
         Error_Msg = ""
         ReadOnly_Renamed = False
         StreamIsCompressed = False

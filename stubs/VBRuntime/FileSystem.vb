@@ -2,10 +2,11 @@
 ' file that does). Mono's VB runtime writes a file opened for Output or Append as UTF-8 (its
 ' VB6OutputFile.OpenFile sets New UTF8Encoding(False)), where .NET Framework writes the ANSI code
 ' page, one byte per character: PDF_DOC's compressed page streams, held one character per byte
-' (Chr(0..255)), came out corrupted. Print and PrintLine first set such a file's writer to one byte
-' per character (ISO-8859-1: character n below 256 is byte n, as Chr's bytes come back on Windows),
-' so that Seek and LOF count the bytes written; every member then hands on to the VB runtime. Compiled
-' into the program so that the runtime's file numbers are the program's own.
+' (Chr(0..255)), came out corrupted. Print and PrintLine first set such a file's writer to code page
+' 1252, the ANSI code page of the PDF's WinAnsiEncoding, which gives back each byte Chr and Asc map
+' (under Mono as on Windows), so that Seek and LOF count the bytes written; every member then hands
+' on to the VB runtime. Compiled into the program so that the runtime's file numbers are the
+' program's own.
 Imports System.IO
 Imports System.Reflection
 Imports System.Text
@@ -13,29 +14,29 @@ Imports VB = Microsoft.VisualBasic
 
 Friend Class FileSystem
 
-    Private Shared ReadOnly OneBytePerChar As Encoding = Encoding.GetEncoding(28591)
+    Private Shared ReadOnly Ansi As Encoding = Encoding.GetEncoding(1252)
 
-    Private Shared Sub WriteOneBytePerChar(ByVal FileNumber As Integer)
+    Private Shared Sub WriteAnsi(ByVal FileNumber As Integer)
         Dim mode As OpenMode = VB.FileSystem.FileAttr(FileNumber)
         If mode <> OpenMode.Output And mode <> OpenMode.Append Then Exit Sub
         Dim file As Object = GetType(VB.FileSystem).GetMethod("GetStream", BindingFlags.NonPublic Or BindingFlags.Static, Nothing, {GetType(Assembly), GetType(Integer)}, Nothing).Invoke(Nothing, {Assembly.GetExecutingAssembly(), FileNumber})
         Dim t As Type = file.GetType().BaseType
         Dim fEncoding As FieldInfo = t.GetField("m_Encoding", BindingFlags.NonPublic Or BindingFlags.Instance)
-        If fEncoding.GetValue(file) Is OneBytePerChar Then Exit Sub
+        If fEncoding.GetValue(file) Is Ansi Then Exit Sub
         Dim fWriter As FieldInfo = t.GetField("m_sw", BindingFlags.NonPublic Or BindingFlags.Instance)
         CType(fWriter.GetValue(file), StreamWriter).Flush()
         Dim stream As FileStream = t.GetField("m_file", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(file)
-        fEncoding.SetValue(file, OneBytePerChar)
-        fWriter.SetValue(file, New StreamWriter(stream, OneBytePerChar) With {.AutoFlush = True, .NewLine = vbCrLf})
+        fEncoding.SetValue(file, Ansi)
+        fWriter.SetValue(file, New StreamWriter(stream, Ansi) With {.AutoFlush = True, .NewLine = vbCrLf})
     End Sub
 
     Public Shared Sub PrintLine(ByVal FileNumber As Integer, ByVal ParamArray Output() As Object)
-        WriteOneBytePerChar(FileNumber)
+        WriteAnsi(FileNumber)
         VB.FileSystem.PrintLine(FileNumber, Output)
     End Sub
 
     Public Shared Sub Print(ByVal FileNumber As Integer, ByVal ParamArray Output() As Object)
-        WriteOneBytePerChar(FileNumber)
+        WriteAnsi(FileNumber)
         VB.FileSystem.Print(FileNumber, Output)
     End Sub
 

@@ -100,6 +100,7 @@ Public Class ProjectFileTests
         Project.OnOffer(Sub(f) reopened = f.T.Text)
         Assert.Contains("CRR", offer)
         Assert.Equal(offer, reopened)
+        SelectedOpt = 0 ' START offers a new project again, as after the program's start
     End Sub
 
     <Fact>

@@ -2,6 +2,9 @@ Imports System.Collections.Concurrent
 Imports System.Reflection
 Imports System.Threading
 
+' The screens are one program's: tests that show them take turns.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The tests' way into the program: its start-up once, and one thread that owns every form, where
 ''' a timer answers message boxes and acts on screens while they are shown modally.
