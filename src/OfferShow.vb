@@ -336,7 +336,8 @@ End Sub
         PROGRESS_OF_CALC.Show()
         System.Windows.Forms.Application.DoEvents()
         FaiTestoStampa(1)
-        PROGRESS_OF_CALC.Close()
+        ' Mono ignores Close while OfferShow is shown modally; Dispose closes it as Close does on Windows.
+        PROGRESS_OF_CALC.Dispose()
         EnableCmd()
     End Sub
 
@@ -345,7 +346,8 @@ End Sub
         PROGRESS_OF_CALC.Show()
         System.Windows.Forms.Application.DoEvents()
         FaiTestoStampa(2)
-        PROGRESS_OF_CALC.Close()
+        ' Mono ignores Close while OfferShow is shown modally; Dispose closes it as Close does on Windows.
+        PROGRESS_OF_CALC.Dispose()
         EnableCmd()
     End Sub
 

@@ -2,6 +2,9 @@ Imports System.Collections.Concurrent
 Imports System.Reflection
 Imports System.Threading
 
+' The screens are one program's: tests that show them take turns.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The tests' way into the program: its start-up once, and one thread that owns every form, where
 ''' a timer answers message boxes and acts on screens while they are shown modally.
@@ -32,6 +35,9 @@ Friend Module Screens
                      Try
                          If Not Loaded Then
                              ChDir(AppDomain.CurrentDomain.BaseDirectory)
+                             ' What the main window's Load sets before Main: the edition.
+                             ShownProgramVersion = "V197"
+                             PROG_USER = "GARREREL"
                              LoadProgramData()
                              Loaded = True
                          End If
@@ -79,7 +85,9 @@ Friend Module Screens
             Dim s = Steps.FirstOrDefault(Function(p) p.Key Is f.GetType())
             If s.Key IsNot Nothing Then
                 Steps.Remove(s)
-                s.Value.Invoke(f)
+                ' Queued, so this tick ends first: Mono ticks a timer again only after its handler
+                ' has returned, and the action may open message boxes of its own.
+                f.BeginInvoke(New Action(Sub() s.Value.Invoke(f)))
                 Exit For
             End If
         Next
