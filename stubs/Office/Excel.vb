@@ -17,16 +17,11 @@ Namespace Excel
         ''' <summary>Path of the last file written, for tests.</summary>
         Public Shared LastFile As String
 
-        Private mVisible As Boolean
         Private mWorkbooks As New Workbooks
         Private mLanguageSettings As New LanguageSettings
 
-        Public Property Visible As Boolean
-            Get
-                Return mVisible
-            End Get
+        Public WriteOnly Property Visible As Boolean
             Set(ByVal value As Boolean)
-                mVisible = value
                 If value AndAlso mWorkbooks.Last IsNot Nothing Then
                     LastFile = mWorkbooks.Last.Sheet.WriteFile()
                 End If
@@ -228,16 +223,9 @@ Namespace Excel
             Return list
         End Function
 
-        Friend Function First() As CellData
-            Return Sheet.Cell(Row1, Col1)
-        End Function
-
         ' A string starting with "=" is a formula, one starting with "'" is text: both are kept as
         ' written. In a merged area only the top left cell takes the value.
-        Public Property Value As Object
-            Get
-                Return First().Value
-            End Get
+        Public WriteOnly Property Value As Object
             Set(ByVal value As Object)
                 For Each c As CellData In AllCells()
                     If Not Sheet.Hidden(c.Row, c.Col) Then c.Value = value
@@ -246,46 +234,31 @@ Namespace Excel
         End Property
 
         ' The formula in the user's language, e.g. "=ROUND((N7*(100-O7)/100);1)"; kept like Value.
-        Public Property FormulaLocal As Object
-            Get
-                Return Value
-            End Get
+        Public WriteOnly Property FormulaLocal As Object
             Set(ByVal value As Object)
                 Me.Value = value
             End Set
         End Property
 
-        Public Property NumberFormat As String
-            Get
-                Return First().NumberFormat
-            End Get
+        Public WriteOnly Property NumberFormat As String
             Set(ByVal value As String)
                 For Each c As CellData In AllCells() : c.NumberFormat = value : Next
             End Set
         End Property
 
-        Public Property HorizontalAlignment As Integer
-            Get
-                Return First().HorizontalAlignment
-            End Get
+        Public WriteOnly Property HorizontalAlignment As Integer
             Set(ByVal value As Integer)
                 For Each c As CellData In AllCells() : c.HorizontalAlignment = value : Next
             End Set
         End Property
 
-        Public Property VerticalAlignment As Integer
-            Get
-                Return First().VerticalAlignment
-            End Get
+        Public WriteOnly Property VerticalAlignment As Integer
             Set(ByVal value As Integer)
                 For Each c As CellData In AllCells() : c.VerticalAlignment = value : Next
             End Set
         End Property
 
-        Public Property WrapText As Boolean
-            Get
-                Return First().WrapText
-            End Get
+        Public WriteOnly Property WrapText As Boolean
             Set(ByVal value As Boolean)
                 For Each c As CellData In AllCells() : c.WrapText = value : Next
             End Set
@@ -311,19 +284,19 @@ Namespace Excel
 
         Public ReadOnly Property Font As Font
             Get
-                Return New Font(Me)
+                Return New Font With {.Range = Me}
             End Get
         End Property
 
         Public ReadOnly Property Borders As Borders
             Get
-                Return New Borders(Me)
+                Return New Borders With {.Range = Me}
             End Get
         End Property
 
         Public ReadOnly Property Interior As Interior
             Get
-                Return New Interior(Me)
+                Return New Interior With {.Range = Me}
             End Get
         End Property
 
@@ -331,25 +304,15 @@ Namespace Excel
 
     Public Class Font
 
-        Private Range As Range
+        Friend Range As Range
 
-        Friend Sub New(ByVal Range As Range)
-            Me.Range = Range
-        End Sub
-
-        Public Property Bold As Boolean
-            Get
-                Return Range.First().Bold
-            End Get
+        Public WriteOnly Property Bold As Boolean
             Set(ByVal value As Boolean)
                 For Each c As CellData In Range.AllCells() : c.Bold = value : Next
             End Set
         End Property
 
-        Public Property Color As Integer
-            Get
-                Return Range.First().FontColor
-            End Get
+        Public WriteOnly Property Color As Integer
             Set(ByVal value As Integer)
                 For Each c As CellData In Range.AllCells() : c.FontColor = value : Next
             End Set
@@ -359,25 +322,15 @@ Namespace Excel
 
     Public Class Borders
 
-        Private Range As Range
+        Friend Range As Range
 
-        Friend Sub New(ByVal Range As Range)
-            Me.Range = Range
-        End Sub
-
-        Public Property Weight As Integer
-            Get
-                Return Range.First().BorderWeight
-            End Get
+        Public WriteOnly Property Weight As Integer
             Set(ByVal value As Integer)
                 For Each c As CellData In Range.AllCells() : c.BorderWeight = value : Next
             End Set
         End Property
 
-        Public Property Color As Integer
-            Get
-                Return Range.First().BorderColor
-            End Get
+        Public WriteOnly Property Color As Integer
             Set(ByVal value As Integer)
                 For Each c As CellData In Range.AllCells() : c.BorderColor = value : Next
             End Set
@@ -387,16 +340,9 @@ Namespace Excel
 
     Public Class Interior
 
-        Private Range As Range
+        Friend Range As Range
 
-        Friend Sub New(ByVal Range As Range)
-            Me.Range = Range
-        End Sub
-
-        Public Property Color As Integer
-            Get
-                Return Range.First().InteriorColor
-            End Get
+        Public WriteOnly Property Color As Integer
             Set(ByVal value As Integer)
                 For Each c As CellData In Range.AllCells() : c.InteriorColor = value : Next
             End Set

@@ -17,16 +17,11 @@ Namespace Word
         ''' <summary>Path of the last file written, for tests.</summary>
         Public Shared LastFile As String
 
-        Private mVisible As Boolean
         Private mDocuments As New Documents
         Private mOptions As New Options
 
-        Public Property Visible As Boolean
-            Get
-                Return mVisible
-            End Get
+        Public WriteOnly Property Visible As Boolean
             Set(ByVal value As Boolean)
-                mVisible = value
                 If value AndAlso mDocuments.Last IsNot Nothing Then mDocuments.Last.WriteFile()
             End Set
         End Property
