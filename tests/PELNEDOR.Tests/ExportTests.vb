@@ -57,6 +57,7 @@ Public Class ExportTests
         Dim offer As String = PdfText(Path.Combine(Project.Folder, "offer.pdf"))
         Assert.Contains("Fan coil unit CRR 3-MV", offer)
         Assert.Contains("Required cooling capacity: 2326 W", offer)
+        Assert.Matches("CRR3-MV\) +560\.00 +1 +560\.00", offer)
         ' The viewer: no program is found for the file, so the program says where it is.
         Assert.Equal({"The system is out of memory or resources.", "APRIRE IL FILE: " & Path.Combine(Project.Folder, "offer.pdf")}, Screens.Messages.Take(2))
     End Sub
