@@ -82,6 +82,10 @@ Friend Class AccGrid
         ' from closing the form before the confirmation.
         CmdClearAll.DialogResult = Windows.Forms.DialogResult.None
         Cmd14.DialogResult = Windows.Forms.DialogResult.None
+        ' Mono closes a modal form as soon as a button's DialogResult is set, before the Click
+        ' handler sets PressedKey, so OK and back would ask "EXIT?".
+        Cmd11.DialogResult = Windows.Forms.DialogResult.None
+        Cmd12.DialogResult = Windows.Forms.DialogResult.None
         Call SetFormIcon(Me)
         FanType = inp(ActualPos).FanType
         Esec = inp(ActualPos).Esecuz

@@ -2056,6 +2056,9 @@ Friend Class AskMobil
 
         Try
             Parm.PressedKey = 31111
+            ' Mono closes a modal form as soon as a button's DialogResult is set, before the
+            ' Click handler sets PressedKey, so back would ask "EXIT?".
+            Cmd12.DialogResult = System.Windows.Forms.DialogResult.None
             Me.SuspendLayout()
 
             CLICKSTOP = -1

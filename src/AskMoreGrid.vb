@@ -13,6 +13,10 @@ Public Class AskMoreGrid
 
     Private Sub AskMoreGrid_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Call SetFormIcon(Me)
+        ' Mono closes a modal form as soon as a button's DialogResult is set, before the Click
+        ' handler sets PressedKey, so OK and back would ask "EXIT?".
+        Cmd11.DialogResult = Windows.Forms.DialogResult.None
+        Cmd12.DialogResult = Windows.Forms.DialogResult.None
 
         ' Suppresses the grid's click and selection handlers while the grid is rebuilt, so they
         ' don't overwrite GRow and ActualPos. As a Short, True is stored as -1.
@@ -79,6 +83,9 @@ Public Class AskMoreGrid
         lst.Columns(0).Width = 10 * lst.ClientSize.Width / 105
         lst.Columns(1).Width = 10 * lst.ClientSize.Width / 105
         lst.Columns(2).Width = 80 * lst.ClientSize.Width / 105
+        ' Mono keeps the designer's fill weights when a width is set in Fill mode, where .NET
+        ' turns the widths into weights.
+        lst.Columns(0).FillWeight = 10 : lst.Columns(1).FillWeight = 10 : lst.Columns(2).FillWeight = 80
         FrameParm(3)
         x = FramLin()
         Label1.Text = x

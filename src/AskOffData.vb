@@ -142,6 +142,9 @@ Friend Class AskOffData
 	End Sub
 	Private Sub AskOffData_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		Me.SuspendLayout()
+		' Mono closes a modal form as soon as a button's DialogResult is set, before the Click
+		' handler sets PressedKey, so back would ask "EXIT?".
+		Cmd12.DialogResult = System.Windows.Forms.DialogResult.None
 		Dim i As Short
 		For i = 1 To 13
 			L1(i).Visible = False

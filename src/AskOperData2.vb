@@ -35,6 +35,9 @@ Public Class AskOperData2
 
     Private Sub AskOperData_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Me.SuspendLayout()
+        ' Mono closes a modal form as soon as a button's DialogResult is set, before the Click
+        ' handler sets PressedKey, so back would ask "EXIT?".
+        Cmd12.DialogResult = System.Windows.Forms.DialogResult.None
 
         CoilCalcMethod2.Visible = False
         CoilCalcMethod1.Visible = False

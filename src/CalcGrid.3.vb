@@ -15,6 +15,9 @@ Partial Friend Class CalcGrid
         ' While CLICKSTOP is non-zero, both export handlers exit at once. It stays -1 for the
         ' whole load and is cleared only once the grid is filled and sorted.
         CLICKSTOP = -1
+        ' Mono closes a modal form as soon as a button's DialogResult is set, before the Click
+        ' handler sets ClosingBy, so back would ask "EXIT?".
+        Cmd12.DialogResult = System.Windows.Forms.DialogResult.None
         If y2max < ymax Then
             GroupBox1.Visible = False
             ByCouples = False
@@ -334,6 +337,9 @@ Partial Friend Class CalcGrid
                         row = New DataGridViewRow()
                         Rrws.Add(row)
                         row.CreateCells(grd, gridRow)
+                        ' Mono's cell clones share the template's Style, so one row's highlight
+                        ' would colour every row: each cell takes its own copy, as in .NET.
+                        For Each cl As DataGridViewCell In row.Cells : cl.Style = New DataGridViewCellStyle(cl.Style) : Next
                     Else
                         grd.Rows(row_index).SetValues(gridRow)
                     End If
