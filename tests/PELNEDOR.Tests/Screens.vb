@@ -58,6 +58,8 @@ Friend Module Screens
         Steps.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) action(CType(f, T))))
     End Sub
 
+    Private ReadOnly ShownRaised As FieldInfo = GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance)
+
     Private Sub Pump()
         Dim tick As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler tick.Tick, AddressOf Watch
@@ -76,10 +78,15 @@ Friend Module Screens
                 f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
                 Exit For
             End If
+            ' A form counts as shown once its Load has run to the end: a Load that calls DoEvents
+            ' is already Visible (Mono's Form.shown_raised is set after Shown).
+            If ShownRaised IsNot Nothing AndAlso Not CBool(ShownRaised.GetValue(f)) Then Continue For
             Dim s = Steps.FirstOrDefault(Function(p) p.Key Is f.GetType())
             If s.Key IsNot Nothing Then
                 Steps.Remove(s)
-                s.Value.Invoke(f)
+                ' Queued, so this tick ends first: Mono ticks a timer again only after its handler
+                ' has returned, and the action may open message boxes of its own.
+                f.BeginInvoke(New Action(Sub() s.Value.Invoke(f)))
                 Exit For
             End If
         Next
