@@ -79,6 +79,9 @@ Public Class AskMoreGrid
         lst.Columns(0).Width = 10 * lst.ClientSize.Width / 105
         lst.Columns(1).Width = 10 * lst.ClientSize.Width / 105
         lst.Columns(2).Width = 80 * lst.ClientSize.Width / 105
+        ' Mono keeps the designer's fill weights when a width is set in Fill mode, where .NET
+        ' turns the widths into weights.
+        lst.Columns(0).FillWeight = 10 : lst.Columns(1).FillWeight = 10 : lst.Columns(2).FillWeight = 80
         FrameParm(3)
         x = FramLin()
         Label1.Text = x

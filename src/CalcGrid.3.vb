@@ -334,6 +334,9 @@ Partial Friend Class CalcGrid
                         row = New DataGridViewRow()
                         Rrws.Add(row)
                         row.CreateCells(grd, gridRow)
+                        ' Mono's cell clones share the template's Style, so one row's highlight
+                        ' would colour every row: each cell takes its own copy, as in .NET.
+                        For Each cl As DataGridViewCell In row.Cells : cl.Style = New DataGridViewCellStyle(cl.Style) : Next
                     Else
                         grd.Rows(row_index).SetValues(gridRow)
                     End If
