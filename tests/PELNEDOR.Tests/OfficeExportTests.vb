@@ -12,6 +12,7 @@ Public Class OfficeExportTests
     ' A new position left with OK on each screen, its calculation, then the results grid with
     ' action on it; OK then takes the selected unit.
     Private Shared Sub OnResults(ByVal action As Action(Of CalcGrid))
+        Screens.OnShown(Of START)(Sub(f) f.Cmd11.PerformClick())   'new project
         Screens.OnShown(Of AskOffData)(Sub(f) f.Cmd11.PerformClick())
         Screens.OnShown(Of AskMobil)(Sub(f) f.Cmd11.PerformClick())
         Screens.OnShown(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick())
@@ -20,6 +21,7 @@ Public Class OfficeExportTests
                                          f.Cmd11.PerformClick()
                                      End Sub)
         Screens.Run(Sub()
+                        Forms.START.ShowDialog()
                         Forms.AskOffData.ShowDialog()
                         Forms.AskMobil.ShowDialog()
                         InpActualPosSpeed = inp(ActualPos).speed
@@ -67,8 +69,6 @@ Public Class OfficeExportTests
                   End Sub)
         Screens.OnShown(Of AccGrid)(Sub(f)
                                         f.CmdExcel.PerformClick()
-                                        ' As OK sets it: under Mono the button's designer DialogResult closes the form first.
-                                        Parm.PressedKey = 4
                                         f.Cmd11.PerformClick()
                                     End Sub)
         Screens.Run(Sub() Forms.AccGrid.ShowDialog())

@@ -28,15 +28,8 @@ Friend Module Project
         Screens.OnShown(Of AskMobil)(Sub(f) f.Cmd11.PerformClick())
         Screens.OnShown(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick())
         Screens.OnShown(Of CalcGrid)(Sub(f) f.Cmd11.PerformClick())
-        ' Their OK buttons carry a DialogResult, which under Mono closes the form before the click.
-        Screens.OnShown(Of AccGrid)(Sub(f)
-                                       f.Cmd11.DialogResult = DialogResult.None
-                                       f.Cmd11.PerformClick()
-                                   End Sub)
-        Screens.OnShown(Of AskMoreGrid)(Sub(f)
-                                           f.Cmd11.DialogResult = DialogResult.None
-                                           f.Cmd11.PerformClick()
-                                       End Sub)
+        Screens.OnShown(Of AccGrid)(Sub(f) f.Cmd11.PerformClick())
+        Screens.OnShown(Of AskMoreGrid)(Sub(f) f.Cmd11.PerformClick())
         Screens.Run(Sub()
                         With Global.PELNEDOR.My.MyProject.Forms
                             .START.ShowDialog()
