@@ -64,7 +64,9 @@ Public Class ExportTests
 
     <Fact>
     Public Sub OfferRtfHoldsThePageHeadingTheUnitAndPrices()
+        InOff.ScontoInp = "10+5"
         Project.Make()
+        InOff.ScontoInp = ""                 'the next project's offer has no discount again
         Screens.Messages.Clear()
         Project.OnOffer(Sub(f) f.Cmd_SAVE_AND_SHOW_RTF.PerformClick())
         Dim rtf As String = File.ReadAllText("temp.rtf")
@@ -72,7 +74,7 @@ Public Class ExportTests
         Assert.Contains("\paperh15840\paperw12240\margl1134\margr567\margt1134\margb1134", rtf)
         Assert.Contains("{\header \qr {", rtf)
         Assert.Contains("Fan coil unit CRR 3-MV", rtf)
-        Assert.Matches("CRR3-MV\)\t 560\.00\t 1\t 560\.00", rtf)
+        Assert.Matches("CRR3-MV\)\t 560\.00\t 1\t 560\.00\t 14\.50\t 479\.00", rtf)   'discount 10+5
         Assert.Equal({"The system is out of memory or resources.", "PER CONSULTARE I DATI DI BASE, APRIRE IL FILE: temp.rtf"}, Screens.Messages.Take(2))
     End Sub
 
