@@ -8,13 +8,6 @@ Imports Xunit
 ''' </summary>
 Public Class ChainTests
 
-    ''' <summary>The default instances, read on the forms' thread (My.Forms is per thread).</summary>
-    Private Shared ReadOnly Property Forms As Global.PELNEDOR.My.MyProject.MyForms
-        Get
-            Return Global.PELNEDOR.My.MyProject.Forms
-        End Get
-    End Property
-
     ''' <summary>
     ''' New project, the offer header (customer, discount "10+5"), the unit and the operating data,
     ''' each screen left with OK; the unit's function, mode and required cooling (W) as the user

@@ -6,20 +6,11 @@ Imports Xunit
 
 Public Class ExportTests
 
-    ''' <summary>Shows the results grid of the project, does action on it, then goes on with OK.</summary>
-    Private Shared Sub OnResults(ByVal action As Action(Of CalcGrid))
-        Screens.OnShown(Of CalcGrid)(Sub(f)
-                                        action(f)
-                                        f.Cmd11.PerformClick()
-                                    End Sub)
-        Screens.Run(Sub() Global.PELNEDOR.My.MyProject.Forms.CalcGrid.ShowDialog())
-    End Sub
-
     <Fact>
     Public Sub ResultsTextFileHoldsTheUnitsAndTheirResults()
         Project.Make()
         Screens.AnswerFile(Path.Combine(Project.Folder, "results.txt"))
-        OnResults(Sub(f) f.CmdExport.PerformClick())
+        Project.OnResults(Sub(f) f.CmdExport.PerformClick())
         Dim text As String = File.ReadAllText(Path.Combine(Project.Folder, "results.TXT"))
         Assert.Matches("CRR 2 +Med +-18\.0 +12\.0 +0\.091", text)
         Assert.Matches("CRR 3 +Med +20\.3 .* 2797 +2053", text)
@@ -51,7 +42,7 @@ Public Class ExportTests
         Project.Make()
         Screens.Messages.Clear()
         Screens.AnswerFile(Path.Combine(Project.Folder, "results.pdf"), Path.Combine(Project.Folder, "offer.pdf"))
-        OnResults(Sub(f) f.Cmd_PDF.PerformClick())
+        Project.OnResults(Sub(f) f.Cmd_PDF.PerformClick())
         Project.OnOffer(Sub(f) f.CMD_PDF_VIEW.PerformClick())
         Assert.Matches("CRR 3 +Med +20\.3 .* 2797 +2053", PdfText(Path.Combine(Project.Folder, "results.pdf")))
         Dim offer As String = PdfText(Path.Combine(Project.Folder, "offer.pdf"))

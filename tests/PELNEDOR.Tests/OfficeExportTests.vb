@@ -7,28 +7,10 @@ Imports Xunit
 ''' </summary>
 Public Class OfficeExportTests
 
-    Private Shared ReadOnly Forms As Global.PELNEDOR.My.MyProject.MyForms = Global.PELNEDOR.My.MyProject.Forms
-
-    ' A new position left with OK on each screen, its calculation, then the results grid with
-    ' action on it; OK then takes the selected unit.
+    ' A project as a user makes it (Project.Make), then the results grid with action on it.
     Private Shared Sub OnResults(ByVal action As Action(Of CalcGrid))
-        Screens.OnShown(Of START)(Sub(f) f.Cmd11.PerformClick())   'new project
-        Screens.OnShown(Of AskOffData)(Sub(f) f.Cmd11.PerformClick())
-        Screens.OnShown(Of AskMobil)(Sub(f) f.Cmd11.PerformClick())
-        Screens.OnShown(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick())
-        Screens.OnShown(Of CalcGrid)(Sub(f)
-                                         action(f)
-                                         f.Cmd11.PerformClick()
-                                     End Sub)
-        Screens.Run(Sub()
-                        Forms.START.ShowDialog()
-                        Forms.AskOffData.ShowDialog()
-                        Forms.AskMobil.ShowDialog()
-                        InpActualPosSpeed = inp(ActualPos).speed
-                        Forms.AskOperData2.ShowDialog()
-                        Assert.True(Calculate())
-                        Forms.CalcGrid.ShowDialog()
-                    End Sub)
+        Project.Make()
+        Project.OnResults(action)
     End Sub
 
     Private Shared Function Lines(ByVal path As String) As String()
@@ -78,18 +60,11 @@ Public Class OfficeExportTests
         Assert.Equal(vbTab & "TCR" & vbTab & "A1001" & vbTab & "Wall thermostat with 3-speed switch", l(3))
     End Sub
 
-    ' The offer of the unit taken in the results grid, with 2 pieces of the first accessory.
+    ' The offer of the project, with 2 pieces of the first accessory.
     Private Shared Sub OnOffer(ByVal action As Action(Of OfferShow))
-        OnResults(Sub(f)
-                  End Sub)
-        Screens.OnShown(Of OfferShow)(Sub(f)
-                                          action(f)
-                                          f.CmdBACK.PerformClick()
-                                      End Sub)
-        Screens.Run(Sub()
-                        SetAccSelected(inp(ActualPos).AccSelected, 1, 2)
-                        Forms.OfferShow.ShowDialog()
-                    End Sub)
+        Project.Make()
+        Screens.Run(Sub() SetAccSelected(inp(ActualPos).AccSelected, 1, 2))
+        Project.OnOffer(action)
     End Sub
 
     <Fact>

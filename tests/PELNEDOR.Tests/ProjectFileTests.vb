@@ -31,7 +31,7 @@ Friend Module Project
         Screens.OnShown(Of AccGrid)(Sub(f) f.Cmd11.PerformClick())
         Screens.OnShown(Of AskMoreGrid)(Sub(f) f.Cmd11.PerformClick())
         Screens.Run(Sub()
-                        With Global.PELNEDOR.My.MyProject.Forms
+                        With Forms
                             .START.ShowDialog()
                             At_prog_start = False
                             .AskOffData.ShowDialog()
@@ -46,13 +46,22 @@ Friend Module Project
                     End Sub)
     End Sub
 
+    ''' <summary>Shows the results grid of the project, does action on it, then goes on with OK.</summary>
+    Public Sub OnResults(ByVal action As Action(Of CalcGrid))
+        Screens.OnShown(Of CalcGrid)(Sub(f)
+                                        action(f)
+                                        f.Cmd11.PerformClick()
+                                    End Sub)
+        Screens.Run(Sub() Forms.CalcGrid.ShowDialog())
+    End Sub
+
     ''' <summary>Shows the offer, does action on it, then goes back.</summary>
     Public Sub OnOffer(ByVal action As Action(Of OfferShow))
         Screens.OnShown(Of OfferShow)(Sub(f)
                                           action(f)
                                           f.CmdBACK.PerformClick()
                                       End Sub)
-        Screens.Run(Sub() Global.PELNEDOR.My.MyProject.Forms.OfferShow.ShowDialog())
+        Screens.Run(Sub() Forms.OfferShow.ShowDialog())
     End Sub
 
     ''' <summary>The chosen unit's results at each speed, as saved.</summary>
@@ -86,7 +95,7 @@ Public Class ProjectFileTests
                                      f.Option01.Checked = True
                                      f.Cmd11.PerformClick()
                                  End Sub)
-        Screens.Run(Sub() Global.PELNEDOR.My.MyProject.Forms.START.ShowDialog())
+        Screens.Run(Sub() Forms.START.ShowDialog())
         Assert.Equal(size, inp(1).mdIdx)
         Assert.Equal(results, Project.Results())
         Dim reopened As String = ""
@@ -113,7 +122,7 @@ Public Class ProjectFileTests
                                      f.Option00.Checked = True
                                      f.Cmd11.PerformClick()
                                  End Sub)
-        Screens.Run(Sub() Global.PELNEDOR.My.MyProject.Forms.START.ShowDialog())
+        Screens.Run(Sub() Forms.START.ShowDialog())
         Assert.Equal({"The file is not a valid project or is damaged: " & other}, Screens.Messages)
         Assert.True(stayed)
         Assert.Equal("before", offer)

@@ -16,6 +16,13 @@ Friend Module Screens
     Private Loaded As Boolean
     Private StepFailure As Exception
 
+    ''' <summary>The default instances, read on the forms' thread (My.Forms is per thread).</summary>
+    Public ReadOnly Property Forms As Global.PELNEDOR.My.MyProject.MyForms
+        Get
+            Return Global.PELNEDOR.My.MyProject.Forms
+        End Get
+    End Property
+
     ''' <summary>The texts of the message boxes answered so far.</summary>
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly Answers As New Queue(Of DialogResult)

@@ -2,8 +2,6 @@ Imports Xunit
 
 Public Class StartTests
 
-    Private Shared ReadOnly Forms As Global.PELNEDOR.My.MyProject.MyForms = Global.PELNEDOR.My.MyProject.Forms
-
     <Fact>
     Public Sub StartShowsTheFiveOptionsFromTheDataFile()
         Dim texts As New List(Of String)
