@@ -12,14 +12,14 @@ Friend Module MainProg
     Const ToTheStart As Short = 3
 
     'screens, kept in Parm.Fase
-    Const FaseSTART As Short = 0
-    Const FaseAskOffData As Short = 3
-    Const FaseAskMobil As Short = 4
-    Const FaseAskOperData2 As Short = 5
-    Const FaseCalcGrid As Short = 6
-    Const FaseAccGrid As Short = 7
-    Const FaseAskMoreGrid As Short = 8
-    Const FaseOfferShow As Short = 9
+    Friend Const FaseSTART As Short = 0
+    Friend Const FaseAskOffData As Short = 3
+    Friend Const FaseAskMobil As Short = 4
+    Friend Const FaseAskOperData2 As Short = 5
+    Friend Const FaseCalcGrid As Short = 6
+    Friend Const FaseAccGrid As Short = 7
+    Friend Const FaseAskMoreGrid As Short = 8
+    Friend Const FaseOfferShow As Short = 9
 
     Public Sub Main()
         LoadProgramData()
@@ -71,7 +71,7 @@ Friend Module MainProg
     ''' <summary>
     ''' Shows the screen of Parm.Fase and moves Parm.Fase on by the key that closed it.
     ''' </summary>
-    Private Sub NextScreen()
+    Friend Sub NextScreen()
         Select Case Parm.Fase
             Case FaseSTART
                 My.Forms.START.ShowDialog()

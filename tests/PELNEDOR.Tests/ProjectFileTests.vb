@@ -129,3 +129,33 @@ Public Class ProjectFileTests
     End Sub
 
 End Class
+
+''' <summary>Where each screen's buttons lead, as MainProg joins the screens.</summary>
+Public Class ScreenSequenceTests
+
+    Private Shared Function AfterScreen(ByVal fase As Short) As Short
+        Screens.Run(Sub()
+                        Parm.Fase = fase
+                        NextScreen()
+                    End Sub)
+        Return Parm.Fase
+    End Function
+
+    <Fact>
+    Public Sub ButtonsLeadForwardBackAndToTheBeginning()
+        Project.Make()
+        Screens.OnShown(Of AskMoreGrid)(Sub(f) f.CmdInizio.PerformClick())
+        Assert.Equal(FaseSTART, AfterScreen(FaseAskMoreGrid))
+        Screens.OnShown(Of AskOffData)(Sub(f) f.Cmd12.PerformClick())
+        Assert.Equal(FaseSTART, AfterScreen(FaseAskOffData))
+        Screens.OnShown(Of AskMoreGrid)(Sub(f) f.CmdNewPos.PerformClick())
+        Assert.Equal(FaseAskMobil, AfterScreen(FaseAskMoreGrid))
+        Assert.Equal(2, InOff.NumOfPositions)
+        Screens.OnShown(Of AskMobil)(Sub(f) f.Cmd12.PerformClick())
+        Assert.Equal(FaseAskOffData, AfterScreen(FaseAskMobil))
+        Screens.OnShown(Of OfferShow)(Sub(f) f.CmdBACK.PerformClick())
+        Screens.Answer(DialogResult.No)                                   'not saved
+        Assert.Equal(FaseAskMoreGrid, AfterScreen(FaseOfferShow))
+    End Sub
+
+End Class
