@@ -14,18 +14,17 @@ Public Class ChainTests
     ''' chose them.
     ''' </summary>
     Private Shared Sub NewPosition(ByVal qualiFun As Short, ByVal resaMax As Short, ByVal coolingW As Single)
+        Parm.Fase = FaseSTART
         Screens.OnShown(Of START)(Sub(f) f.Cmd11.PerformClick())
-        Forms.START.ShowDialog()
-        At_prog_start = False
+        NextScreen()
         InOff.Customer = "Rossi Srl" : InOff.ScontoInp = "10+5"
         InOff.StampoPrezNet = True : InOff.StampoCondiz = True
         Screens.OnShown(Of AskOffData)(Sub(f) f.Cmd11.PerformClick())
-        Forms.AskOffData.ShowDialog()
+        NextScreen()
         inp(ActualPos).QualiFun = qualiFun : inp(ActualPos).ResaMax = resaMax
         inp(ActualPos).NumUnit = 2
         Screens.OnShown(Of AskMobil)(Sub(f) f.Cmd11.PerformClick())
-        Forms.AskMobil.ShowDialog()
-        InpActualPosSpeed = inp(ActualPos).speed
+        NextScreen()
         inp(ActualPos).Raff.PRI = coolingW
         Screens.OnShown(Of AskOperData2)(Sub(f) f.Cmd11.PerformClick())
         Forms.AskOperData2.ShowDialog()

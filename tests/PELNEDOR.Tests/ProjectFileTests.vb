@@ -31,18 +31,11 @@ Friend Module Project
         Screens.OnShown(Of AccGrid)(Sub(f) f.Cmd11.PerformClick())
         Screens.OnShown(Of AskMoreGrid)(Sub(f) f.Cmd11.PerformClick())
         Screens.Run(Sub()
-                        With Forms
-                            .START.ShowDialog()
-                            At_prog_start = False
-                            .AskOffData.ShowDialog()
-                            .AskMobil.ShowDialog()
-                            InpActualPosSpeed = inp(ActualPos).speed
-                            .AskOperData2.ShowDialog()
-                            Assert.True(Calculate())
-                            .CalcGrid.ShowDialog()
-                            .AccGrid.ShowDialog()
-                            .AskMoreGrid.ShowDialog()
-                        End With
+                        Parm.Fase = FaseSTART
+                        For n = 1 To 7                    'START .. AskMoreGrid, with the calculation
+                            NextScreen()
+                        Next
+                        Assert.Equal(FaseOfferShow, Parm.Fase)
                     End Sub)
     End Sub
 
