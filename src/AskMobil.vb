@@ -2056,6 +2056,9 @@ Friend Class AskMobil
 
         Try
             Parm.PressedKey = 31111
+            ' CancelButton gives Cmd12 DialogResult Cancel, which under Mono closes the form before
+            ' its click: None leaves back (and Escape) to Cmd12_Click.
+            Cmd12.DialogResult = System.Windows.Forms.DialogResult.None
             Me.SuspendLayout()
 
             CLICKSTOP = -1

@@ -164,6 +164,9 @@ Friend Class AskOffData
 		CLICKSTOP = True
 		Me.KeyPreview = True
 		Parm.PressedKey = 31111
+		' CancelButton gives Cmd12 DialogResult Cancel, which under Mono closes the form before
+		' its click: None leaves back (and Escape) to Cmd12_Click.
+		Cmd12.DialogResult = System.Windows.Forms.DialogResult.None
 		' Row 0 is placed one row height above the top. With a height of 25 and V_gap of 6, row 1
 		' then lands at -25 + 25 + 2*6 = 12.
 		L1(0).Top = -L1(0).Height

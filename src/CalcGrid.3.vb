@@ -567,45 +567,45 @@ Partial Friend Class CalcGrid
     Private Sub PRINT_OPT_DATS()
 
 
-        ' s is the line buffer for PrintOneLin0; setting it to an empty string prints a blank
+        ' A is the line buffer for PrintOneLin0; setting it to an empty string prints a blank
         ' line.
-        s = Trim(inp(ActualPos).Posiz)
+        A = Trim(inp(ActualPos).Posiz)
         PrintOneLin0()
-        s = ""
+        A = ""
         PrintOneLin0()
         If IsUser("MELREMEX") Then
-            s = Trim(SelectedFanTypeName)
+            A = Trim(SelectedFanTypeName)
             PrintOneLin0()
 
-            s = SelectedMotorTypeName
+            A = SelectedMotorTypeName
             PrintOneLin0()
             If FanType = 6 Or FanType = 11 Then
-                s = SelectedFilterTypeName
+                A = SelectedFilterTypeName
                 PrintOneLin0()
 
 
                 If FanType = 6 Then
-                    s = SelectedSpeedRangeName
+                    A = SelectedSpeedRangeName
                     PrintOneLin0()
                 End If
 
-                s = SelectedHeightName
+                A = SelectedHeightName
                 PrintOneLin0()
             Else
                 If FanType = 5 Or FanType = 13 Then
                     ' Fan type 13 gets a coil line but no execution line.
                     If Not FanType = 13 Then
-                        s = Trim(SelectedEsecuzName)
+                        A = Trim(SelectedEsecuzName)
                         PrintOneLin0()
                     End If
 
-                    s = Trim(SelectedNumOfCoilsName)
+                    A = Trim(SelectedNumOfCoilsName)
                     PrintOneLin0()
 
                 End If
             End If
             If inp(ActualPos).dBa_Dat > 0 Then
-                s = "MAX NR: " + CStr(inp(ActualPos).dBA)
+                A = "MAX NR: " + CStr(inp(ActualPos).dBA)
                 PrintOneLin0()
             End If
 
@@ -614,29 +614,29 @@ Partial Friend Class CalcGrid
             ' Otherwise each goes on its own line.
             If Me.ORIEN_LANDSCAPE.Checked And idx <> 2 Then
                 If FanType = 6 Or FanType = 11 Then
-                    s = Trim(SelectedFanTypeName) + "   --   " + Trim(SelectedNumOfCoilsName)
+                    A = Trim(SelectedFanTypeName) + "   --   " + Trim(SelectedNumOfCoilsName)
                 Else
-                    s = Trim(SelectedFanTypeName) + "   --   " +
+                    A = Trim(SelectedFanTypeName) + "   --   " +
                     Trim(SelectedEsecuzName) + "   --   " +
                     Trim(SelectedNumOfCoilsName)
                 End If
                 PrintOneLin0()
             Else
 
-                s = Trim(SelectedFanTypeName)
+                A = Trim(SelectedFanTypeName)
                 PrintOneLin0()
                 ' Fan types 6 and 11 have no execution name line.
                 If Not (FanType = 6 Or FanType = 11) Then
-                    s = Trim(SelectedEsecuzName)
+                    A = Trim(SelectedEsecuzName)
                     PrintOneLin0()
                 End If
-                s = Trim(SelectedNumOfCoilsName)
+                A = Trim(SelectedNumOfCoilsName)
 
                 PrintOneLin0()
 
             End If
         End If
-        s = ""
+        A = ""
         PrintOneLin0()
         QFun = inp(ActualPos).QualiFun
         If QFun = 1 Then

@@ -264,13 +264,8 @@ Partial Friend Class CalcGrid
         ' A nonzero CLICKSTOP ignores the click.
         If CLICKSTOP <> 0 Then Exit Sub
 
-        Dim fontName As String = My.Settings.PrinterFontName
+        Dim fontName As String
         Dim fontSize As Single
-        If ORIEN_LANDSCAPE.Checked Then
-            fontSize = My.Settings.PrinterFontSize
-        Else
-            fontSize = My.Settings.PrinterFontSize_Vertical
-        End If
         Dim styleFlags As Integer
         Dim printUnit As GraphicsUnit = GraphicsUnit.Point
 
@@ -282,6 +277,13 @@ Partial Friend Class CalcGrid
         Do_DialogFont()
 
         If Parm.PressedKey <> 10 Then
+            ' The font is read after the dialog has saved the user's choice.
+            fontName = My.Settings.PrinterFontName
+            If ORIEN_LANDSCAPE.Checked Then
+                fontSize = My.Settings.PrinterFontSize
+            Else
+                fontSize = My.Settings.PrinterFontSize_Vertical
+            End If
             styleFlags = 0
             ' Bold and Italic are separate bit flags, so adding them gives the same result as
             ' combining them with Or.

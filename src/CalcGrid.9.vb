@@ -250,24 +250,42 @@ Partial Friend Class CalcGrid
 #Region "SORTS"
 
     ''' <summary>
-    ''' Sorts the rows, Pos1(1..NumOfRows), on column nCol of Txts: as numbers when FieldType is
-    ''' 1, as text when it is 2; reversed when direction is des.
+    ''' Sorts the units on column nCol of their first-function rows ymin..ymax: as numbers when
+    ''' FieldType is 1, as text when it is 2; reversed when direction is des. Each place of a
+    ''' first-function row in Pos1 takes the next unit in that order and each place of a
+    ''' second-function row its twin y2min + (p - ymin), so the grouping's layout stays and the
+    ''' blank row keeps its place. With one function ymin..ymax are all the rows.
     ''' </summary>
     Private Sub DO_SORT()
-        Dim k As Integer
+        Dim k, n, n2 As Integer
+        Dim units(NumOfRows) As Integer
 
         For k = 1 To NumOfRows
-            CodF(k) = Val(Txts(nCol, Pos1(k)))
-            CodS(k) = Txts(nCol, Pos1(k))
+            If Pos1(k) >= ymin And Pos1(k) <= ymax Then
+                n = n + 1
+                units(n) = Pos1(k)
+                CodF(n) = Val(Txts(nCol, units(n)))
+                CodS(n) = Txts(nCol, units(n))
+            End If
         Next
         If FieldType = 1 Then
-            DoSortF(NumOfRows, CodF, Pos1)
+            DoSortF(n, CodF, units)
         Else
-            DoSortS(NumOfRows, CodS, Pos1)
+            DoSortS(n, CodS, units)
         End If
         If direction = des Then
-            Array.Reverse(Pos1, 1, NumOfRows)
+            Array.Reverse(units, 1, n)
         End If
+        n = 0
+        For k = 1 To NumOfRows
+            If Pos1(k) >= ymin And Pos1(k) <= ymax Then
+                n = n + 1
+                Pos1(k) = units(n)
+            ElseIf Pos1(k) >= y2min And Pos1(k) <= y2max Then
+                n2 = n2 + 1
+                Pos1(k) = y2min + units(n2) - ymin
+            End If
+        Next
     End Sub
 
 

@@ -141,11 +141,12 @@ Friend Class START
 			
 			UserData.ShowDialog()
 			
-			' Setup only runs a dialog; the earlier option is restored and CANC keeps this form
-			' open.
+			' Setup only runs a dialog; the earlier option is restored, CANC keeps this form open
+			' and 31111 makes a later user close ask "EXIT?" again.
 			SelectedOpt = PrecSelected
 			Option1(SelectedOpt).Checked = True
 			CANC = -1
+			Parm.PressedKey = 31111
 		ElseIf SelectedOpt = Lingua Then 
 			Actual_choice = Lang
 			
@@ -172,6 +173,7 @@ Friend Class START
 			SelectedOpt = PrecSelected
 			Option1(SelectedOpt).Checked = True
 			CANC = -1
+			Parm.PressedKey = 31111
 		End If
 	End Sub
 	

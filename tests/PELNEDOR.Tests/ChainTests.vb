@@ -150,6 +150,42 @@ Public Class ChainTests
     End Sub
 
     <Fact>
+    Public Sub CoolingAndHeatingSortedKeepEachUnitWithItsTwinAndOkSavesTheClickedOne()
+        Dim layouts As New List(Of List(Of String)), clicked As String = ""
+        Screens.Run(Sub()
+                        NewPosition(3, -2, 2326)
+                        Calculate()
+                        Screens.OnShown(Of CalcGrid)(Sub(f)
+                                                         For Each byModel In {True, False}
+                                                             f.GrupLinesByModel.Checked = byModel
+                                                             f.GrupLinesByFunction.Checked = Not byModel
+                                                             For Each k In {1, 2}           'ascending, then descending
+                                                                 Click(f.grd, Calc2.CCols.TotaleW, -1)
+                                                                 layouts.Add(f.grd.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value & "|" & r.Cells(2).Value & "|" & r.Cells(9).Value)).ToList())
+                                                             Next
+                                                         Next
+                                                         ' by function, descending: the heating twin of the second unit
+                                                         clicked = layouts.Last()(1).Split("|"c)(1)
+                                                         Click(f.grd, 2, ymax - ymin + 3)
+                                                         f.Cmd11.PerformClick()
+                                                     End Sub)
+                        Forms.CalcGrid.ShowDialog()
+                        inp(ActualPos).QualiFun = 2 : inp(ActualPos).ResaMax = 0   'the next tests' unit
+                    End Sub)
+        Dim n = ymax - ymin + 1
+        For Each l In layouts
+            Dim byModel = layouts.IndexOf(l) < 2, sign = If(layouts.IndexOf(l) Mod 2 = 0, 1, -1)
+            Dim units = Enumerable.Range(0, n).Select(Function(i) l(If(byModel, 2 * i, i))).ToList()
+            Dim twins = Enumerable.Range(0, n).Select(Function(i) l(If(byModel, 2 * i + 1, n + 1 + i)))
+            Assert.Equal(units.OrderBy(Function(r) sign * Val(r.Split("|"c)(2))), units)
+            Assert.Equal(units.Select(Function(r) r.Remove(r.LastIndexOf("|"c))), twins.Select(Function(r) r.Remove(r.LastIndexOf("|"c))))
+            Assert.Equal("||", l(If(byModel, 2 * n, n)))
+        Next
+        Assert.Equal("CRR 3", clicked)
+        Assert.Equal(clicked, Txts(Calc2.CCols.Modello, inp(ActualPos).SelectedUnit))
+    End Sub
+
+    <Fact>
     Public Sub AccessoriesTickedPricedAndCleared()
         Dim status As New List(Of String), qty As New List(Of Object)
         Screens.Run(Sub()

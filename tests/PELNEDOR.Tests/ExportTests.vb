@@ -9,11 +9,13 @@ Public Class ExportTests
     <Fact>
     Public Sub ResultsTextFileHoldsTheUnitsAndTheirResults()
         Project.Make()
+        inp(1).Posiz = "Office 1"
         Screens.AnswerFile(Path.Combine(Project.Folder, "results.txt"))
         Project.OnResults(Sub(f) f.CmdExport.PerformClick())
         Dim text As String = File.ReadAllText(Path.Combine(Project.Folder, "results.TXT"))
         Assert.Matches("CRR 2 +Med +-18\.0 +12\.0 +0\.091", text)
         Assert.Matches("CRR 3 +Med +20\.3 .* 2797 +2053", text)
+        Assert.Matches("Office 1\r\n\r\nCRR - fan coil unit, compact version +-- +MV - cabinet unit", text)   'the position, the unit
     End Sub
 
     ''' <summary>The text pdftotext reads from a PDF, after checking that each stream inflates.</summary>

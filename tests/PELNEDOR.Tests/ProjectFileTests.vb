@@ -139,13 +139,17 @@ Public Class ScreenSequenceTests
         Project.Make()
         Screens.OnShown(Of AskMoreGrid)(Sub(f) f.CmdInizio.PerformClick())
         Assert.Equal(FaseSTART, AfterScreen(FaseAskMoreGrid))
+        Screens.Messages.Clear()
         Screens.OnShown(Of AskOffData)(Sub(f) f.Cmd12.PerformClick())
         Assert.Equal(FaseSTART, AfterScreen(FaseAskOffData))
         Screens.OnShown(Of AskMoreGrid)(Sub(f) f.CmdNewPos.PerformClick())
         Assert.Equal(FaseAskMobil, AfterScreen(FaseAskMoreGrid))
         Assert.Equal(2, InOff.NumOfPositions)
+        inp(ActualPos).QualiFun = 3
         Screens.OnShown(Of AskMobil)(Sub(f) f.Cmd12.PerformClick())
         Assert.Equal(FaseAskOffData, AfterScreen(FaseAskMobil))
+        Assert.Empty(Screens.Messages)                                    'back asks nothing
+        Assert.Equal(3, inp(ActualPos).QualiFun)
         Screens.OnShown(Of OfferShow)(Sub(f) f.CmdBACK.PerformClick())
         Screens.Answer(DialogResult.No)                                   'not saved
         Assert.Equal(FaseAskMoreGrid, AfterScreen(FaseOfferShow))

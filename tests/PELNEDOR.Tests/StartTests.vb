@@ -35,6 +35,28 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub CloseBoxAfterConfigurationAsksExit()
+        Dim asked As New List(Of String)
+        Screens.OnShown(Of START)(Sub(f)
+                                     Screens.OnShown(Of UserData)(Sub(u)
+                                                                     u.TextBox0.Text = "Anna"
+                                                                     u.TextBox12.Text = "/tmp/progetti"
+                                                                     u.Cmd11.PerformClick()
+                                                                 End Sub)
+                                     f.Option03.Checked = True
+                                     f.Cmd11.PerformClick()
+                                     Screens.Messages.Clear()
+                                     Screens.Answer(DialogResult.No)
+                                     f.Close()                          'the close box
+                                     asked.AddRange(Screens.Messages)
+                                     f.Option00.Checked = True
+                                     f.Cmd11.PerformClick()
+                                 End Sub)
+        Screens.Run(Sub() Forms.START.ShowDialog())
+        Assert.Equal({"EXIT?"}, asked)
+    End Sub
+
+    <Fact>
     Public Sub LanguageChangeReloadsTheTextsAndIsKept()
         Dim italian As String = Nothing
         Screens.OnShown(Of START)(Sub(f)
