@@ -202,7 +202,7 @@ Module COILS_FinEffic
         TabP(2, 7) = 569.0#
         TabP(3, 7) = 613.0#
         TabP(4, 7) = 654.0#
-        TabP(5, 7) = 640.0#
+        TabP(5, 7) = 694.0#
         TabP(1, 8) = 458.0#
         TabP(2, 8) = 500.0#
         TabP(3, 8) = 546.0#
